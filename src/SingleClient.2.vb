@@ -56,9 +56,9 @@ Partial Public Class SingleClient
                     Using db As New LiteDatabase(dbPath)
                         Dim CLOUD_me As LiteCollection(Of CloudMe) =
                            db.GetCollection(Of CloudMe)(CloudsEnum.CloudMe.ToString)
-                        ' FirstOrDefault takes the first document in FindAll order and gives
+                        ' LastOrDefault takes the last document in FindAll order and gives
                         ' Nothing on an empty collection, so no count check is needed.
-                        Dim _CloudMe As CloudMe = CLOUD_me.FindAll.FirstOrDefault
+                        Dim _CloudMe As CloudMe = CLOUD_me.FindAll.LastOrDefault
                         Return _CloudMe
                     End Using
 
@@ -172,8 +172,8 @@ Partial Public Class SingleClient
                     Using db As New LiteDatabase(dbPath)
                         Dim CLOUD_OpenDrive As LiteCollection(Of OpenDrive) =
                             db.GetCollection(Of OpenDrive)(Enums.CloudsEnum.OpenDrive.ToString)
-                        ' First document in FindAll order, or Nothing when empty.
-                        Dim _OpenDrive As OpenDrive = CLOUD_OpenDrive.FindAll.FirstOrDefault
+                        ' Last document in FindAll order, or Nothing when empty.
+                        Dim _OpenDrive As OpenDrive = CLOUD_OpenDrive.FindAll.LastOrDefault
                         Return _OpenDrive
                     End Using
 
@@ -269,8 +269,8 @@ Partial Public Class SingleClient
                     Using db As New LiteDatabase(dbPath)
                         Dim CLOUD_Own As LiteCollection(Of OwnDrive) =
                             db.GetCollection(Of OwnDrive)(Enums.CloudsEnum.OwnDrive.ToString)
-                        ' First document in FindAll order, or Nothing when empty.
-                        Dim _Own As OwnDrive = CLOUD_Own.FindAll.FirstOrDefault
+                        ' Last document in FindAll order, or Nothing when empty.
+                        Dim _Own As OwnDrive = CLOUD_Own.FindAll.LastOrDefault
                         Return _Own
                     End Using
 

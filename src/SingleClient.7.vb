@@ -330,7 +330,7 @@ Partial Public Class SingleClient
             Select Case WithA
                 Case Enums.SingleWith.Default
                     Using db = New LiteDatabase(dbPath)
-                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.Hxload.ToString)
+                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.DDLto.ToString)
 
                         Dim DataDDLto = DDLto_col.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                         Return DataDDLto
@@ -340,7 +340,7 @@ Partial Public Class SingleClient
 
                     Using db = New LiteDatabase(dbPath)
 
-                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.Hxload.ToString)
+                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.DDLto.ToString)
 
                         Dim DataDDLto = DDLto_col.FindAll
                         Dim Count_DDLto = DataDDLto.Count
@@ -359,7 +359,7 @@ Partial Public Class SingleClient
 
                     Using db = New LiteDatabase(dbPath)
 
-                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.Hxload.ToString)
+                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.DDLto.ToString)
 
                         Dim First_DDLto_Options = DDLto_col.FindAll.FirstOrDefault
 
@@ -371,7 +371,7 @@ Partial Public Class SingleClient
 
                     Using db = New LiteDatabase(dbPath)
 
-                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.Hxload.ToString)
+                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.DDLto.ToString)
 
                         Dim Last_DDLto_Options = DDLto_col.FindAll.LastOrDefault
 
@@ -383,7 +383,7 @@ Partial Public Class SingleClient
 
                     Using db = New LiteDatabase(dbPath)
 
-                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.Hxload.ToString)
+                        Dim DDLto_col = db.GetCollection(Of Model.DDLto)(Enums.CloudsEnum.DDLto.ToString)
                         Dim DataDDLto = DDLto_col.FindAll
                         Dim Count_DDLto = DataDDLto.Count
 
@@ -428,7 +428,7 @@ Partial Public Class SingleClient
             Select Case WithA
                 Case Enums.SingleWith.Default
                     Using db = New LiteDatabase(dbPath)
-                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.Saruch.ToString)
+                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.JetLoad.ToString)
 
                         Dim DataJetLoad = JetLoad_col.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                         Return DataJetLoad
@@ -438,7 +438,7 @@ Partial Public Class SingleClient
 
                     Using db = New LiteDatabase(dbPath)
 
-                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.Saruch.ToString)
+                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.JetLoad.ToString)
 
                         Dim DataJetLoad = JetLoad_col.FindAll
                         Dim Count_JetLoad = DataJetLoad.Count
@@ -457,7 +457,7 @@ Partial Public Class SingleClient
 
                     Using db = New LiteDatabase(dbPath)
 
-                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.Saruch.ToString)
+                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.JetLoad.ToString)
 
                         Dim First_JetLoad_Options = JetLoad_col.FindAll.FirstOrDefault
 
@@ -469,7 +469,7 @@ Partial Public Class SingleClient
 
                     Using db = New LiteDatabase(dbPath)
 
-                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.Saruch.ToString)
+                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.JetLoad.ToString)
 
                         Dim Last_JetLoad_Options = JetLoad_col.FindAll.LastOrDefault
 
@@ -481,7 +481,7 @@ Partial Public Class SingleClient
 
                     Using db = New LiteDatabase(dbPath)
 
-                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.Saruch.ToString)
+                        Dim JetLoad_col = db.GetCollection(Of Model.JetLoad)(Enums.CloudsEnum.JetLoad.ToString)
                         Dim DataJetLoad = JetLoad_col.FindAll
                         Dim Count_JetLoad = DataJetLoad.Count
 

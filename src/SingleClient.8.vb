@@ -18,7 +18,7 @@ Partial Public Class SingleClient
                         ' The collection name is the enum member's name, so renaming that
                         ' CloudsEnum member makes this read a different, possibly empty,
                         ' collection.
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.PushBullet, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
                         ' Exact match on the stored "_TheDefaultMark" field. The string must equal
                         ' the field name as stored, and the first matching document or Nothing
                         ' comes back.
@@ -28,7 +28,7 @@ Partial Public Class SingleClient
 
                 Case SingleWith.First
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.PushBullet, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
                         Dim Res = MyCol.FindAll
                         ' An empty collection returns Nothing here, before any lowercasing is
                         ' attempted.
@@ -36,18 +36,18 @@ Partial Public Class SingleClient
                         ' Only the stored mark is lowercased, so TheDefaultMark must already be
                         ' lower case: a stored "Main" matches "main" but not "Main". There is no
                         ' fallback here, so no match gives Nothing.
-                        Return (From itm As RapidVideo In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Return (From itm As RapidVideo In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.PushBullet, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
                         ' First entry in the order FindAll yields; Nothing for an empty
                         ' collection.
                         Return MyCol.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.last
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.PushBullet, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
                         ' LastOrDefault walks the whole collection to reach the end.
                         Return MyCol.FindAll.LastOrDefault()
                     End Using
@@ -58,11 +58,11 @@ Partial Public Class SingleClient
                 ' and "work", "other" gives "Main". Only an empty collection yields Nothing.
                 Case SingleWith.first_have_this_mark
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.PushBullet, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         ' Same lower-case rule for TheDefaultMark as in the First case.
-                        Dim directResult As RapidVideo = (From itm As RapidVideo In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Dim directResult As RapidVideo = (From itm As RapidVideo In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                         If directResult Is Nothing Then
                             ' Null and empty marks both count as unlabelled.
                             Dim WithoutMark As RapidVideo = (From itm As RapidVideo In Res Where String.IsNullOrEmpty(itm._TheDefaultMark)).FirstOrDefault()
@@ -106,7 +106,7 @@ Partial Public Class SingleClient
                         If Res.Count.Equals(0) Then Return Nothing
                         ' TheDefaultMark must be lower case, since only the stored mark is
                         ' lowercased.
-                        Return (From itm As VidCloud In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Return (From itm As VidCloud In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
@@ -124,7 +124,7 @@ Partial Public Class SingleClient
                         Dim MyCol = DBx.GetCollection(Of VidCloud)(CType(CloudsEnum.VidCloud, CloudsEnum).ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
-                        Dim directResult As VidCloud = (From itm As VidCloud In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Dim directResult As VidCloud = (From itm As VidCloud In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                         If directResult Is Nothing Then
                             Dim WithoutMark As VidCloud = (From itm As VidCloud In Res Where String.IsNullOrEmpty(itm._TheDefaultMark)).FirstOrDefault()
 
@@ -165,7 +165,7 @@ Partial Public Class SingleClient
                         If Res.Count.Equals(0) Then Return Nothing
                         ' TheDefaultMark must be lower case, since only the stored mark is
                         ' lowercased.
-                        Return (From itm As Streamango In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Return (From itm As Streamango In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
@@ -183,7 +183,7 @@ Partial Public Class SingleClient
                         Dim MyCol = DBx.GetCollection(Of Streamango)(CType(CloudsEnum.Streamango, CloudsEnum).ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
-                        Dim directResult As Streamango = (From itm As Streamango In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Dim directResult As Streamango = (From itm As Streamango In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                         If directResult Is Nothing Then
                             Dim WithoutMark As Streamango = (From itm As Streamango In Res Where String.IsNullOrEmpty(itm._TheDefaultMark)).FirstOrDefault()
 
@@ -224,7 +224,7 @@ Partial Public Class SingleClient
                         If Res.Count.Equals(0) Then Return Nothing
                         ' TheDefaultMark must be lower case, since only the stored mark is
                         ' lowercased.
-                        Return (From itm As FlipDrive In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Return (From itm As FlipDrive In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
@@ -242,7 +242,7 @@ Partial Public Class SingleClient
                         Dim MyCol = DBx.GetCollection(Of FlipDrive)(CType(CloudsEnum.FlipDrive, CloudsEnum).ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
-                        Dim directResult As FlipDrive = (From itm As FlipDrive In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Dim directResult As FlipDrive = (From itm As FlipDrive In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                         If directResult Is Nothing Then
                             Dim WithoutMark As FlipDrive = (From itm As FlipDrive In Res Where String.IsNullOrEmpty(itm._TheDefaultMark)).FirstOrDefault()
 
@@ -282,7 +282,7 @@ Partial Public Class SingleClient
                         If Res.Count.Equals(0) Then Return Nothing
                         ' TheDefaultMark must be lower case, since only the stored mark is
                         ' lowercased.
-                        Return (From itm As Jheberg In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Return (From itm As Jheberg In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
@@ -300,7 +300,7 @@ Partial Public Class SingleClient
                         Dim MyCol = DBx.GetCollection(Of Jheberg)(CType(CloudsEnum.Jheberg, CloudsEnum).ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
-                        Dim directResult As Jheberg = (From itm As Jheberg In Res Where itm._TheDefaultMark.ToLower.Equals(TheDefaultMark)).FirstOrDefault
+                        Dim directResult As Jheberg = (From itm As Jheberg In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
                         If directResult Is Nothing Then
                             Dim WithoutMark As Jheberg = (From itm As Jheberg In Res Where String.IsNullOrEmpty(itm._TheDefaultMark)).FirstOrDefault()
 

@@ -1,0 +1,58 @@
+''' <summary>
+''' Slips once seen to give a wrong account or a throw.
+''' </summary>
+Public Class SlipTests
+    Inherits AccountFile
+
+    <Fact>
+    Public Sub EachFunction_ReadsItsOwnServicesCollection()
+        Save(CloudsEnum.Hxload, New Hxload With {._TheDefaultMark = "Hxload"})
+        Save(CloudsEnum.DDLto, New DDLto With {._TheDefaultMark = "DDLto"})
+        Save(CloudsEnum.Saruch, New Saruch With {._TheDefaultMark = "Saruch"})
+        Save(CloudsEnum.JetLoad, New JetLoad With {._TheDefaultMark = "JetLoad"})
+        Save(CloudsEnum.PushBullet, New PushBullet With {._TheDefaultMark = "pushbullet"})
+        Save(CloudsEnum.RapidVideo, New RapidVideo With {._TheDefaultMark = "rapidvideo"})
+        For Each rule In {SingleWith.Default, SingleWith.Type, SingleWith.First, SingleWith.Last, SingleWith.Select}
+            Assert.Equal("DDLto", Client.DDLto(rule, "DDLto")._TheDefaultMark)
+            Assert.Equal("JetLoad", Client.JetLoad(rule, "JetLoad")._TheDefaultMark)
+        Next
+        Dim direct As New SingleClient
+        For Each rule In {SingleWith.ThisID, SingleWith.First, SingleWith.firstofall, SingleWith.last, SingleWith.first_have_this_mark}
+            Assert.Equal("rapidvideo", direct.RapidVideo(rule, "rapidvideo")._TheDefaultMark)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Last_GivesTheLastAccount()
+        Save(CloudsEnum.CloudMe, New CloudMe With {._TheDefaultMark = "a"}, New CloudMe With {._TheDefaultMark = "b"})
+        Save(CloudsEnum.OpenDrive, New OpenDrive With {._TheDefaultMark = "a"}, New OpenDrive With {._TheDefaultMark = "b"})
+        Save(CloudsEnum.OwnDrive, New OwnDrive With {._TheDefaultMark = "a"}, New OwnDrive With {._TheDefaultMark = "b"})
+        Assert.Equal("b", Client.CloudMe(SingleWith.Last)._TheDefaultMark)
+        Assert.Equal("b", Client.OpenDrive(SingleWith.Last)._TheDefaultMark)
+        Assert.Equal("b", Client.OwnDrive(SingleWith.Last)._TheDefaultMark)
+    End Sub
+
+    <Fact>
+    Public Sub LowerCaseMarkRules_PassOverAnAccountWithNoMark()
+        Save(CloudsEnum.RapidVideo, New RapidVideo With {._TheDefaultMark = "Main"}, New RapidVideo, New RapidVideo With {._TheDefaultMark = "work"})
+        Save(CloudsEnum.VidCloud, New VidCloud With {._TheDefaultMark = "Main"}, New VidCloud, New VidCloud With {._TheDefaultMark = "work"})
+        Save(CloudsEnum.Streamango, New Streamango With {._TheDefaultMark = "Main"}, New Streamango, New Streamango With {._TheDefaultMark = "work"})
+        Save(CloudsEnum.FlipDrive, New FlipDrive With {._TheDefaultMark = "Main"}, New FlipDrive, New FlipDrive With {._TheDefaultMark = "work"})
+        Save(CloudsEnum.Jheberg, New Jheberg With {._TheDefaultMark = "Main"}, New Jheberg, New Jheberg With {._TheDefaultMark = "work"})
+        Dim direct As New SingleClient
+        Dim lookUps As New List(Of Func(Of SingleWith, String, Object)) From {
+            Function(rule, mark) direct.RapidVideo(rule, mark),
+            Function(rule, mark) direct.VidCloud(rule, mark),
+            Function(rule, mark) direct.Streamango(rule, mark),
+            Function(rule, mark) direct.FlipDrive(rule, mark),
+            Function(rule, mark) direct.Jheberg(rule, mark)}
+        For Each lookUp In lookUps
+            Dim unmarked = lookUp(SingleWith.first_have_this_mark, "other")
+            Assert.NotNull(unmarked)
+            Assert.Null(unmarked._TheDefaultMark)
+            Assert.Equal("work", CStr(lookUp(SingleWith.first_have_this_mark, "work")._TheDefaultMark))
+            Assert.Equal("Main", CStr(lookUp(SingleWith.First, "main")._TheDefaultMark))
+        Next
+    End Sub
+
+End Class
