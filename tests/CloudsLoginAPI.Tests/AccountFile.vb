@@ -8,7 +8,8 @@
 Public MustInherit Class AccountFile
     Implements IDisposable
 
-    Protected ReadOnly Client As ISingle = New SingleClient
+    Protected ReadOnly Direct As New SingleClient
+    Protected ReadOnly Client As ISingle = Direct
     Protected ReadOnly TestFile As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".db")
 
     Protected Sub New()

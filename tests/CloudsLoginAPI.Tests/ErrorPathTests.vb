@@ -7,7 +7,6 @@ Public Class ErrorPathTests
 
     <Fact>
     Public Sub EmptyCollection_GivesNothing()
-        Dim direct As New SingleClient
         Assert.Null(Client.Koofer(SingleWith.For_Refresh_Token))
         Assert.Null(Client.SmartFile(SingleWith.EMail, "x@mail"))
         Assert.Null(Client.Zaclys(SingleWith.FindOneTheDefaulElse, "a"))
@@ -15,7 +14,7 @@ Public Class ErrorPathTests
         Assert.Null(Client.MediaFire(SingleWith.WithSmart))
         Assert.Null(Client.Cloudinary(SingleWith.Default, "a"))
         Assert.Null(Client.Hxload(SingleWith.Select, "a"))
-        Assert.Null(direct.VidCloud(SingleWith.first_have_this_mark, "a"))
+        Assert.Null(Direct.VidCloud(SingleWith.first_have_this_mark, "a"))
         Assert.Null(Client.WeTransfer(SingleWith.Max))
         Assert.Null(Client.MagentaCLOUD(SingleWith.FirstByDefaultMarkORNull, "a"))
     End Sub
@@ -39,7 +38,7 @@ Public Class ErrorPathTests
         Assert.Null(Client.MediaFire(SingleWith.First, "a"))
         Assert.Null(Client.Cloudinary(SingleWith.First, "a"))
         Assert.Null(Client.Hxload(SingleWith.ThisID, "a"))
-        Assert.Null(New SingleClient().VidCloud(SingleWith.Select, "a"))
+        Assert.Null(Direct.VidCloud(SingleWith.Select, "a"))
         Assert.Null(Client.WeTransfer(SingleWith.First, "a"))
         Assert.Null(Client.MagentaCLOUD(SingleWith.Last, "a"))
     End Sub
@@ -50,7 +49,6 @@ Public Class ErrorPathTests
             db.GetCollection(Of Koofer)(CloudsEnum.Koofer.ToString).Insert(New Koofer With {._TheDefaultMark = "a"})
         End Using
         Dim liteError = Assert.ThrowsAny(Of LiteException)(Sub() Call New LiteDatabase(TestFile).Dispose())
-        Dim direct As New SingleClient
         Dim calls As New List(Of Func(Of Object)) From {
             Function() Client.Koofer(SingleWith.First),
             Function() Client.SmartFile(SingleWith.First),
@@ -59,7 +57,7 @@ Public Class ErrorPathTests
             Function() Client.MediaFire(SingleWith.WithSmart),
             Function() Client.Cloudinary(SingleWith.Default),
             Function() Client.Hxload(SingleWith.First),
-            Function() direct.VidCloud(SingleWith.firstofall),
+            Function() Direct.VidCloud(SingleWith.firstofall),
             Function() Client.WeTransfer(SingleWith.Max),
             Function() Client.MagentaCLOUD(SingleWith.FirstOrDefault)}
         For Each lookUp In calls

@@ -107,15 +107,14 @@ Public Class RuleFamilyTests
              New VidCloud With {._TheDefaultMark = "Main"},
              New VidCloud With {._TheDefaultMark = "work"},
              New VidCloud With {._TheDefaultMark = "Spare"})
-        Dim direct As New SingleClient
-        Assert.Equal("work", direct.VidCloud(SingleWith.ThisID, "work")._TheDefaultMark)
+        Assert.Equal("work", Direct.VidCloud(SingleWith.ThisID, "work")._TheDefaultMark)
         ' Only the stored mark is lower-cased.
-        Assert.Equal("Main", direct.VidCloud(SingleWith.First, "main")._TheDefaultMark)
-        Assert.Null(direct.VidCloud(SingleWith.First, "Main"))
-        Assert.Equal("Main", direct.VidCloud(SingleWith.firstofall)._TheDefaultMark)
-        Assert.Equal("Spare", direct.VidCloud(SingleWith.last)._TheDefaultMark)
-        Assert.Equal("Spare", direct.VidCloud(SingleWith.first_have_this_mark, "spare")._TheDefaultMark)
-        Assert.Equal("Main", direct.VidCloud(SingleWith.first_have_this_mark, "other")._TheDefaultMark)
+        Assert.Equal("Main", Direct.VidCloud(SingleWith.First, "main")._TheDefaultMark)
+        Assert.Null(Direct.VidCloud(SingleWith.First, "Main"))
+        Assert.Equal("Main", Direct.VidCloud(SingleWith.firstofall)._TheDefaultMark)
+        Assert.Equal("Spare", Direct.VidCloud(SingleWith.last)._TheDefaultMark)
+        Assert.Equal("Spare", Direct.VidCloud(SingleWith.first_have_this_mark, "spare")._TheDefaultMark)
+        Assert.Equal("Main", Direct.VidCloud(SingleWith.first_have_this_mark, "other")._TheDefaultMark)
     End Sub
 
     <Fact>

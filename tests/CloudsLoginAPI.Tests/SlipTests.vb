@@ -16,9 +16,8 @@ Public Class SlipTests
             Assert.Equal("DDLto", Client.DDLto(rule, "DDLto")._TheDefaultMark)
             Assert.Equal("JetLoad", Client.JetLoad(rule, "JetLoad")._TheDefaultMark)
         Next
-        Dim direct As New SingleClient
         For Each rule In {SingleWith.ThisID, SingleWith.First, SingleWith.firstofall, SingleWith.last, SingleWith.first_have_this_mark}
-            Assert.Equal("rapidvideo", direct.RapidVideo(rule, "rapidvideo")._TheDefaultMark)
+            Assert.Equal("rapidvideo", Direct.RapidVideo(rule, "rapidvideo")._TheDefaultMark)
         Next
     End Sub
 
@@ -39,13 +38,12 @@ Public Class SlipTests
         Save(CloudsEnum.Streamango, New Streamango With {._TheDefaultMark = "Main"}, New Streamango, New Streamango With {._TheDefaultMark = "work"})
         Save(CloudsEnum.FlipDrive, New FlipDrive With {._TheDefaultMark = "Main"}, New FlipDrive, New FlipDrive With {._TheDefaultMark = "work"})
         Save(CloudsEnum.Jheberg, New Jheberg With {._TheDefaultMark = "Main"}, New Jheberg, New Jheberg With {._TheDefaultMark = "work"})
-        Dim direct As New SingleClient
         Dim lookUps As New List(Of Func(Of SingleWith, String, Object)) From {
-            Function(rule, mark) direct.RapidVideo(rule, mark),
-            Function(rule, mark) direct.VidCloud(rule, mark),
-            Function(rule, mark) direct.Streamango(rule, mark),
-            Function(rule, mark) direct.FlipDrive(rule, mark),
-            Function(rule, mark) direct.Jheberg(rule, mark)}
+            Function(rule, mark) Direct.RapidVideo(rule, mark),
+            Function(rule, mark) Direct.VidCloud(rule, mark),
+            Function(rule, mark) Direct.Streamango(rule, mark),
+            Function(rule, mark) Direct.FlipDrive(rule, mark),
+            Function(rule, mark) Direct.Jheberg(rule, mark)}
         For Each lookUp In lookUps
             Dim unmarked = lookUp(SingleWith.first_have_this_mark, "other")
             Assert.NotNull(unmarked)
