@@ -37,9 +37,9 @@ Partial Public Class SingleClient
                             Return Nothing
                         End If
 
-                        ' Returns the first record flagged as default, or Nothing when none is
-                        ' flagged. No other record is considered in this choice.
-                        Return SelectResult.Where(Function(x) x._IsDefault = True).FirstOrDefault
+                        ' Returns a record picked at random from all the stored records, flagged
+                        ' as default or not.
+                        Return SelectResult(New Random().Next(SelectResult.Count))
                     End Using
 
                 Case Enums.SingleWith.FirstOne
@@ -115,9 +115,8 @@ Partial Public Class SingleClient
                             Return Nothing
                         End If
 
-                        ' Returns the flagged default or Nothing, as in the Cloudinary Random
-                        ' choice.
-                        Return SelectResult.Where(Function(x) x._IsDefault = True).FirstOrDefault
+                        ' Returns a record picked at random, as in the Cloudinary Random choice.
+                        Return SelectResult(New Random().Next(SelectResult.Count))
                     End Using
 
                 Case Enums.SingleWith.FirstOne
@@ -185,9 +184,8 @@ Partial Public Class SingleClient
                             Return Nothing
                         End If
 
-                        ' Returns the flagged default or Nothing, as in the Cloudinary Random
-                        ' choice.
-                        Return SelectResult.Where(Function(x) x._IsDefault = True).FirstOrDefault
+                        ' Returns a record picked at random, as in the Cloudinary Random choice.
+                        Return SelectResult(New Random().Next(SelectResult.Count))
                     End Using
 
                 Case Enums.SingleWith.FirstOne
@@ -255,9 +253,8 @@ Partial Public Class SingleClient
                             Return Nothing
                         End If
 
-                        ' Returns the flagged default or Nothing, as in the Cloudinary Random
-                        ' choice.
-                        Return SelectResult.Where(Function(x) x._IsDefault = True).FirstOrDefault
+                        ' Returns a record picked at random, as in the Cloudinary Random choice.
+                        Return SelectResult(New Random().Next(SelectResult.Count))
                     End Using
 
                 Case Enums.SingleWith.FirstOne
@@ -327,9 +324,8 @@ Partial Public Class SingleClient
                             Return Nothing
                         End If
 
-                        ' Returns the flagged default or Nothing, as in the Cloudinary Random
-                        ' choice.
-                        Return SelectResult.Where(Function(x) x._IsDefault = True).FirstOrDefault
+                        ' Returns a record picked at random, as in the Cloudinary Random choice.
+                        Return SelectResult(New Random().Next(SelectResult.Count))
                     End Using
 
                 Case Enums.SingleWith.FirstOne

@@ -81,7 +81,7 @@ Public Class RuleFamilyTests
              New Cloudinary With {._TheDefaultMark = "b", ._IsDefault = True},
              New Cloudinary With {._TheDefaultMark = "c"})
         Assert.Equal("c", Client.Cloudinary(SingleWith.TheDefaultMark, "c")._TheDefaultMark)
-        Assert.Equal("b", Client.Cloudinary(SingleWith.Random)._TheDefaultMark)
+        Assert.Contains(Client.Cloudinary(SingleWith.Random)._TheDefaultMark, {"a", "b", "c"})
         Assert.Equal("a", Client.Cloudinary(SingleWith.FirstOne)._TheDefaultMark)
         Assert.Equal("c", Client.Cloudinary(SingleWith.LastOne)._TheDefaultMark)
         Assert.Equal("b", Client.Cloudinary(SingleWith.Default, "c")._TheDefaultMark)

@@ -52,5 +52,26 @@ Public Class SlipTests
             Assert.Equal("Main", CStr(lookUp(SingleWith.First, "main")._TheDefaultMark))
         Next
     End Sub
+    <Fact>
+    Public Sub Random_PicksAmongAllAccounts()
+        Save(CloudsEnum.Cloudinary, New Cloudinary With {._TheDefaultMark = "a"}, New Cloudinary With {._TheDefaultMark = "b", ._IsDefault = True})
+        Save(CloudsEnum.Hostr, New Hostr With {._TheDefaultMark = "a"}, New Hostr With {._TheDefaultMark = "b"})
+        Save(CloudsEnum.RGHost, New RGHost With {._TheDefaultMark = "a"}, New RGHost With {._TheDefaultMark = "b"})
+        Save(CloudsEnum.Gett, New Gett With {._TheDefaultMark = "a"}, New Gett With {._TheDefaultMark = "b"})
+        Save(CloudsEnum.VeryStream, New VeryStream With {._TheDefaultMark = "a"}, New VeryStream With {._TheDefaultMark = "b"})
+        Dim lookUps As New List(Of Func(Of Object)) From {
+            Function() Client.Cloudinary(SingleWith.Random),
+            Function() Client.Hostr(SingleWith.Random),
+            Function() Client.RGHost(SingleWith.Random),
+            Function() Client.Gett(SingleWith.Random),
+            Function() Client.VeryStream(SingleWith.Random)}
+        For Each lookUp In lookUps
+            Dim seen As New HashSet(Of String)
+            For i = 1 To 64
+                seen.Add(lookUp()?._TheDefaultMark)
+            Next
+            Assert.Equal({"a", "b"}, seen.OrderBy(Function(mark) mark))
+        Next
+    End Sub
 
 End Class
