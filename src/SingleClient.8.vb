@@ -18,7 +18,7 @@ Partial Public Class SingleClient
                         ' The collection name is the enum member's name, so renaming that
                         ' CloudsEnum member makes this read a different, possibly empty,
                         ' collection.
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CloudsEnum.RapidVideo.ToString)
                         ' Exact match on the stored "_TheDefaultMark" field. The string must equal
                         ' the field name as stored, and the first matching document or Nothing
                         ' comes back.
@@ -28,7 +28,7 @@ Partial Public Class SingleClient
 
                 Case SingleWith.First
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CloudsEnum.RapidVideo.ToString)
                         Dim Res = MyCol.FindAll
                         ' An empty collection returns Nothing here, before any lowercasing is
                         ' attempted.
@@ -40,14 +40,14 @@ Partial Public Class SingleClient
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CloudsEnum.RapidVideo.ToString)
                         ' First entry in the order FindAll yields; Nothing for an empty
                         ' collection.
                         Return MyCol.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.last
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CloudsEnum.RapidVideo.ToString)
                         ' LastOrDefault walks the whole collection to reach the end.
                         Return MyCol.FindAll.LastOrDefault()
                     End Using
@@ -58,7 +58,7 @@ Partial Public Class SingleClient
                 ' and "work", "other" gives "Main". Only an empty collection yields Nothing.
                 Case SingleWith.first_have_this_mark
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CType(CloudsEnum.RapidVideo, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of RapidVideo)(CloudsEnum.RapidVideo.ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         ' Same lower-case rule for TheDefaultMark as in the First case.
@@ -94,14 +94,14 @@ Partial Public Class SingleClient
             Select Case WithA
                 Case SingleWith.ThisID
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CType(CloudsEnum.VidCloud, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CloudsEnum.VidCloud.ToString)
                         Return MyCol.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                     End Using
 
 
                 Case SingleWith.First
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CType(CloudsEnum.VidCloud, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CloudsEnum.VidCloud.ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         ' TheDefaultMark must be lower case, since only the stored mark is
@@ -110,18 +110,18 @@ Partial Public Class SingleClient
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CType(CloudsEnum.VidCloud, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CloudsEnum.VidCloud.ToString)
                         Return MyCol.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.last
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CType(CloudsEnum.VidCloud, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CloudsEnum.VidCloud.ToString)
                         Return MyCol.FindAll.LastOrDefault()
                     End Using
 
                 Case SingleWith.first_have_this_mark
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CType(CloudsEnum.VidCloud, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of VidCloud)(CloudsEnum.VidCloud.ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         Dim directResult As VidCloud = (From itm As VidCloud In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
@@ -153,14 +153,14 @@ Partial Public Class SingleClient
             Select Case WithA
                 Case SingleWith.ThisID
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Streamango)(CType(CloudsEnum.Streamango, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Streamango)(CloudsEnum.Streamango.ToString)
                         Return MyCol.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                     End Using
 
 
                 Case SingleWith.First
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Streamango)(CType(CloudsEnum.Streamango, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Streamango)(CloudsEnum.Streamango.ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         ' TheDefaultMark must be lower case, since only the stored mark is
@@ -169,18 +169,18 @@ Partial Public Class SingleClient
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Streamango)(CType(CloudsEnum.Streamango, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Streamango)(CloudsEnum.Streamango.ToString)
                         Return MyCol.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.last
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Streamango)(CType(CloudsEnum.Streamango, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Streamango)(CloudsEnum.Streamango.ToString)
                         Return MyCol.FindAll.LastOrDefault()
                     End Using
 
                 Case SingleWith.first_have_this_mark
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Streamango)(CType(CloudsEnum.Streamango, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Streamango)(CloudsEnum.Streamango.ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         Dim directResult As Streamango = (From itm As Streamango In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
@@ -212,14 +212,14 @@ Partial Public Class SingleClient
             Select Case WithA
                 Case SingleWith.ThisID
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CType(CloudsEnum.FlipDrive, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CloudsEnum.FlipDrive.ToString)
                         Return MyCol.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                     End Using
 
 
                 Case SingleWith.First
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CType(CloudsEnum.FlipDrive, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CloudsEnum.FlipDrive.ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         ' TheDefaultMark must be lower case, since only the stored mark is
@@ -228,18 +228,18 @@ Partial Public Class SingleClient
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CType(CloudsEnum.FlipDrive, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CloudsEnum.FlipDrive.ToString)
                         Return MyCol.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.last
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CType(CloudsEnum.FlipDrive, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CloudsEnum.FlipDrive.ToString)
                         Return MyCol.FindAll.LastOrDefault()
                     End Using
 
                 Case SingleWith.first_have_this_mark
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CType(CloudsEnum.FlipDrive, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of FlipDrive)(CloudsEnum.FlipDrive.ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         Dim directResult As FlipDrive = (From itm As FlipDrive In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
@@ -270,14 +270,14 @@ Partial Public Class SingleClient
             Select Case WithA
                 Case SingleWith.ThisID
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CType(CloudsEnum.Jheberg, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CloudsEnum.Jheberg.ToString)
                         Return MyCol.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                     End Using
 
 
                 Case SingleWith.First
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CType(CloudsEnum.Jheberg, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CloudsEnum.Jheberg.ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         ' TheDefaultMark must be lower case, since only the stored mark is
@@ -286,18 +286,18 @@ Partial Public Class SingleClient
                     End Using
                 Case SingleWith.firstofall
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CType(CloudsEnum.Jheberg, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CloudsEnum.Jheberg.ToString)
                         Return MyCol.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.last
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CType(CloudsEnum.Jheberg, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CloudsEnum.Jheberg.ToString)
                         Return MyCol.FindAll.LastOrDefault()
                     End Using
 
                 Case SingleWith.first_have_this_mark
                     Using DBx = New LiteDatabase(dbPath)
-                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CType(CloudsEnum.Jheberg, CloudsEnum).ToString)
+                        Dim MyCol = DBx.GetCollection(Of Jheberg)(CloudsEnum.Jheberg.ToString)
                         Dim Res = MyCol.FindAll
                         If Res.Count.Equals(0) Then Return Nothing
                         Dim directResult As Jheberg = (From itm As Jheberg In Res Where itm._TheDefaultMark?.ToLower.Equals(TheDefaultMark)).FirstOrDefault
