@@ -20,23 +20,23 @@ Partial Public Class SingleClient
 
                         ' The collection name is the enum member's name, so renaming that member
                         ' points these lookups at a different, possibly empty, collection.
-                        Dim colDapper = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
+                        Dim col = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
 
                         ' This filter runs inside LiteDB, and the field name is a plain string. It
                         ' must match the stored field name exactly, or the query finds nothing
                         ' rather than failing.
-                        Return colDapper.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
+                        Return col.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
 
                     End Using
 
                 Case SingleWith.FirstOrDefaultWhereTheDefaultMark
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
+                        Dim col = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
                         ' Count, Where and ElementAtOrDefault each walk this FindAll sequence
                         ' again. All of them must stay inside the Using, while the database is
                         ' still open.
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         ' On an empty collection the result would be Nothing anyway. This check
                         ' only spares the later scans.
@@ -46,34 +46,34 @@ Partial Public Class SingleClient
                         ' This filters in memory after reading every document, unlike
                         ' FindeOneMark, which filters inside LiteDB. Both return the first entry
                         ' whose mark matches.
-                        Return OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        Return results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
 
                     End Using
 
                 Case SingleWith.FirstOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
+                        Dim col = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
 
                         ' This is the first document in the order FindAll yields them.
-                        Return DapperCOl.FindAll.FirstOrDefault
+                        Return col.FindAll.FirstOrDefault
 
                     End Using
 
                 Case SingleWith.LastOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
+                        Dim col = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
 
                         ' LastOrDefault has to read every document in the collection to reach the
                         ' last one.
-                        Return DapperCOl.FindAll.LastOrDefault
+                        Return col.FindAll.LastOrDefault
 
                     End Using
 
                 Case SingleWith.FindOneTheDefaulElse
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim col = db.GetCollection(Of Zaclys)(CloudsEnum.Zaclys.ToString)
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         If foundCount.Equals(0) Then
                             Return Nothing
@@ -81,21 +81,21 @@ Partial Public Class SingleClient
                         ' Priority is the entry with the given mark, then the entry flagged as
                         ' default, then the first entry. For example, if no mark matches and the
                         ' third entry holds "True", the third entry is returned.
-                        Dim OneO = OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
-                        If OneO Is Nothing Then
+                        Dim Marked = results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        If Marked Is Nothing Then
                             ' The default flag is stored as text and compared with the string
                             ' "True", not as a Boolean. A differently written value is not treated
                             ' as the default.
-                            Dim TheReallyDefault = OOO.Where(Function(u) u._TheDefault = "True").FirstOrDefault
+                            Dim TheReallyDefault = results.Where(Function(u) u._TheDefault = "True").FirstOrDefault
                             If TheReallyDefault Is Nothing Then
                                 ' The collection is known to be non-empty here, so this always
                                 ' returns an entry.
-                                Return OOO.ElementAtOrDefault(0)
+                                Return results.ElementAtOrDefault(0)
                             End If
                             Return TheReallyDefault
                         End If
 
-                        Return OneO
+                        Return Marked
                     End Using
 
             End Select
@@ -118,38 +118,38 @@ Partial Public Class SingleClient
                 Case SingleWith.FindeOneMark
                     Using db As New LiteDatabase(dbPath)
 
-                        Dim colDapper = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
+                        Dim col = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
 
-                        Return colDapper.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
+                        Return col.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
 
                     End Using
 
                 Case SingleWith.FirstOrDefaultWhereTheDefaultMark
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim col = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         If foundCount.Equals(0) Then
                             Return Nothing
                         End If
-                        Return OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        Return results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
 
                     End Using
 
                 Case SingleWith.FirstOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
+                        Dim col = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
 
-                        Return DapperCOl.FindAll.FirstOrDefault
+                        Return col.FindAll.FirstOrDefault
 
                     End Using
 
                 Case SingleWith.LastOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
+                        Dim col = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
 
-                        Return DapperCOl.FindAll.LastOrDefault
+                        Return col.FindAll.LastOrDefault
 
                     End Using
 
@@ -157,23 +157,23 @@ Partial Public Class SingleClient
                 ' default, then the first entry.
                 Case SingleWith.FindOneTheDefaulElse
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim col = db.GetCollection(Of oCloud)(CloudsEnum.oCloud.ToString)
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         If foundCount.Equals(0) Then
                             Return Nothing
                         End If
-                        Dim OneO = OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
-                        If OneO Is Nothing Then
-                            Dim TheReallyDefault = OOO.Where(Function(u) u._TheDefault = "True").FirstOrDefault
+                        Dim Marked = results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        If Marked Is Nothing Then
+                            Dim TheReallyDefault = results.Where(Function(u) u._TheDefault = "True").FirstOrDefault
                             If TheReallyDefault Is Nothing Then
-                                Return OOO.ElementAtOrDefault(0)
+                                Return results.ElementAtOrDefault(0)
                             End If
                             Return TheReallyDefault
                         End If
 
-                        Return OneO
+                        Return Marked
                     End Using
 
             End Select
@@ -193,38 +193,38 @@ Partial Public Class SingleClient
                 Case SingleWith.FindeOneMark
                     Using db As New LiteDatabase(dbPath)
 
-                        Dim colDapper = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
+                        Dim col = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
 
-                        Return colDapper.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
+                        Return col.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
 
                     End Using
 
                 Case SingleWith.FirstOrDefaultWhereTheDefaultMark
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim col = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         If foundCount.Equals(0) Then
                             Return Nothing
                         End If
-                        Return OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        Return results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
 
                     End Using
 
                 Case SingleWith.FirstOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
+                        Dim col = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
 
-                        Return DapperCOl.FindAll.FirstOrDefault
+                        Return col.FindAll.FirstOrDefault
 
                     End Using
 
                 Case SingleWith.LastOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
+                        Dim col = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
 
-                        Return DapperCOl.FindAll.LastOrDefault
+                        Return col.FindAll.LastOrDefault
 
                     End Using
 
@@ -232,23 +232,23 @@ Partial Public Class SingleClient
                 ' default, then the first entry.
                 Case SingleWith.FindOneTheDefaulElse
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim col = db.GetCollection(Of FilesFM)(CloudsEnum.FilesFM.ToString)
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         If foundCount.Equals(0) Then
                             Return Nothing
                         End If
-                        Dim OneO = OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
-                        If OneO Is Nothing Then
-                            Dim TheReallyDefault = OOO.Where(Function(u) u._TheDefault = "True").FirstOrDefault
+                        Dim Marked = results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        If Marked Is Nothing Then
+                            Dim TheReallyDefault = results.Where(Function(u) u._TheDefault = "True").FirstOrDefault
                             If TheReallyDefault Is Nothing Then
-                                Return OOO.ElementAtOrDefault(0)
+                                Return results.ElementAtOrDefault(0)
                             End If
                             Return TheReallyDefault
                         End If
 
-                        Return OneO
+                        Return Marked
                     End Using
 
             End Select
@@ -268,38 +268,38 @@ Partial Public Class SingleClient
                 Case SingleWith.FindeOneMark
                     Using db As New LiteDatabase(dbPath)
 
-                        Dim colDapper = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
+                        Dim col = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
 
-                        Return colDapper.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
+                        Return col.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
 
                     End Using
 
                 Case SingleWith.FirstOrDefaultWhereTheDefaultMark
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim col = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         If foundCount.Equals(0) Then
                             Return Nothing
                         End If
-                        Return OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        Return results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
 
                     End Using
 
                 Case SingleWith.FirstOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
+                        Dim col = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
 
-                        Return DapperCOl.FindAll.FirstOrDefault
+                        Return col.FindAll.FirstOrDefault
 
                     End Using
 
                 Case SingleWith.LastOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
+                        Dim col = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
 
-                        Return DapperCOl.FindAll.LastOrDefault
+                        Return col.FindAll.LastOrDefault
 
                     End Using
 
@@ -307,23 +307,23 @@ Partial Public Class SingleClient
                 ' default, then the first entry.
                 Case SingleWith.FindOneTheDefaulElse
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim col = db.GetCollection(Of BlauCloud)(CloudsEnum.BlauCloud.ToString)
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         If foundCount.Equals(0) Then
                             Return Nothing
                         End If
-                        Dim OneO = OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
-                        If OneO Is Nothing Then
-                            Dim TheReallyDefault = OOO.Where(Function(u) u._TheDefault = "True").FirstOrDefault
+                        Dim Marked = results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        If Marked Is Nothing Then
+                            Dim TheReallyDefault = results.Where(Function(u) u._TheDefault = "True").FirstOrDefault
                             If TheReallyDefault Is Nothing Then
-                                Return OOO.ElementAtOrDefault(0)
+                                Return results.ElementAtOrDefault(0)
                             End If
                             Return TheReallyDefault
                         End If
 
-                        Return OneO
+                        Return Marked
                     End Using
 
             End Select
@@ -343,38 +343,38 @@ Partial Public Class SingleClient
                 Case SingleWith.FindeOneMark
                     Using db As New LiteDatabase(dbPath)
 
-                        Dim colDapper = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
+                        Dim col = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
 
-                        Return colDapper.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
+                        Return col.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
 
                     End Using
 
                 Case SingleWith.FirstOrDefaultWhereTheDefaultMark
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim col = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         If foundCount.Equals(0) Then
                             Return Nothing
                         End If
-                        Return OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        Return results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
 
                     End Using
 
                 Case SingleWith.FirstOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
+                        Dim col = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
 
-                        Return DapperCOl.FindAll.FirstOrDefault
+                        Return col.FindAll.FirstOrDefault
 
                     End Using
 
                 Case SingleWith.LastOrDefault
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
+                        Dim col = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
 
-                        Return DapperCOl.FindAll.LastOrDefault
+                        Return col.FindAll.LastOrDefault
 
                     End Using
 
@@ -382,23 +382,23 @@ Partial Public Class SingleClient
                 ' default, then the first entry.
                 Case SingleWith.FindOneTheDefaulElse
                     Using db As New LiteDB.LiteDatabase(dbPath)
-                        Dim DapperCOl = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
-                        Dim OOO = DapperCOl.FindAll
-                        Dim foundCount = OOO.Count
+                        Dim col = db.GetCollection(Of PicturePush)(CloudsEnum.PicturePush.ToString)
+                        Dim results = col.FindAll
+                        Dim foundCount = results.Count
 
                         If foundCount.Equals(0) Then
                             Return Nothing
                         End If
-                        Dim OneO = OOO.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
-                        If OneO Is Nothing Then
-                            Dim TheReallyDefault = OOO.Where(Function(u) u._TheDefault = "True").FirstOrDefault
+                        Dim Marked = results.Where(Function(u) u._TheDefaultMark = TheDefaultMark).FirstOrDefault
+                        If Marked Is Nothing Then
+                            Dim TheReallyDefault = results.Where(Function(u) u._TheDefault = "True").FirstOrDefault
                             If TheReallyDefault Is Nothing Then
-                                Return OOO.ElementAtOrDefault(0)
+                                Return results.ElementAtOrDefault(0)
                             End If
                             Return TheReallyDefault
                         End If
 
-                        Return OneO
+                        Return Marked
                     End Using
 
             End Select
