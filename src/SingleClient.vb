@@ -16,8 +16,8 @@ Partial Public Class SingleClient
                 Case SingleWith.SpecMark
                     ' Each call opens the database at dbPath and disposes it when the Using block
                     ' ends, including when it leaves through Return.
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Peoples = LiteDB.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Peoples = db.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
                         Dim People As Model.Koofer
                         ' FindOne returns Nothing when no record matches. The field is named by
                         ' the string "_TheDefaultMark", so it must match the stored field name
@@ -26,8 +26,8 @@ Partial Public Class SingleClient
                         Return People
                     End Using
                 Case SingleWith.First
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         ' VB's string "=" treats Nothing as equal to "", so records whose Token is
@@ -36,15 +36,15 @@ Partial Public Class SingleClient
                         If CountUser.Equals(0) Then Return Nothing Else Return UserList.Where(Function(e) Not e.Token = "").FirstOrDefault()
                     End Using
                 Case SingleWith.FirstAny
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
                         ' Unlike First, no token filter is applied, so any stored record can come
                         ' back whatever its state.
                         Return Users.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.Last
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
                         ' LastOrDefault reads every record to reach the last one. "Last" follows
                         ' the order FindAll yields; no field sorts it.
                         Return Users.FindAll.LastOrDefault()
@@ -54,8 +54,8 @@ Partial Public Class SingleClient
                 ' an AccessToken and B has neither, B is returned; a record C holding a
                 ' RefreshToken would win over both.
                 Case SingleWith.For_Refresh_Token                ' اخرین شی برای برای دریافت توکین بعد از اتمام
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.Koofer)(CloudsEnum.Koofer.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         ' Past this guard there is at least one record, so ElementAtOrDefault(0)
@@ -94,15 +94,15 @@ Partial Public Class SingleClient
         Try
             Select Case WithA
                 Case SingleWith.SpecMark
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Peoples = LiteDB.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Peoples = db.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
                         Dim People As Model.HiDrive
                         People = Peoples.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                         Return People
                     End Using
                 Case SingleWith.First
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         ' Skips records whose IsExpired is True, and returns Nothing if every
@@ -110,13 +110,13 @@ Partial Public Class SingleClient
                         If CountUser.Equals(0) Then Return Nothing Else Return UserList.Where(Function(e) Not e.IsExpired).FirstOrDefault()
                     End Using
                 Case SingleWith.FirstAny
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
                         Return Users.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.Last
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
                         Return Users.FindAll.LastOrDefault()
                     End Using
 
@@ -124,8 +124,8 @@ Partial Public Class SingleClient
                 ' Nothing, then the first record. Example: if none is expired and only the second
                 ' lacks TokenInfo, the second is returned.
                 Case SingleWith.For_Refresh_Token     ' اخرین شی برای برای دریافت توکین بعد از اتمام
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.HiDrive)(CloudsEnum.HiDrive.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         If CountUser.Equals(0) Then Return Nothing
@@ -156,36 +156,36 @@ Partial Public Class SingleClient
         Try
             Select Case WithA
                 Case SingleWith.SpecMark
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Peoples = LiteDB.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Peoples = db.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
                         Dim People As Model.Box
                         People = Peoples.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                         Return People
                     End Using
                 Case SingleWith.First
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         ' Returns Nothing when every record has AccessTokenIsExpired set to True.
                         If CountUser.Equals(0) Then Return Nothing Else Return UserList.Where(Function(e) e.AccessTokenIsExpired = False).FirstOrDefault()
                     End Using
                 Case SingleWith.FirstAny
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
                         Return Users.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.Last
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
                         Return Users.FindAll.LastOrDefault()
                     End Using
 
                 ' Order of preference: the first record with an expired access token, then the
                 ' first with TokenInfo Nothing, then the first record.
                 Case SingleWith.For_Refresh_Token
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.Box)(CloudsEnum.Box.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         If CountUser.Equals(0) Then Return Nothing
@@ -214,34 +214,34 @@ Partial Public Class SingleClient
         Try
             Select Case WithA
                 Case SingleWith.SpecMark
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Peoples = LiteDB.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Peoples = db.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
                         Dim People As Model.DriveOnWeb
                         People = Peoples.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                         Return People
                     End Using
                 Case SingleWith.First
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         If CountUser.Equals(0) Then Return Nothing Else Return UserList.Where(Function(e) e.IsExpired = False).FirstOrDefault()
                     End Using
                 Case SingleWith.FirstAny
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
                         Return Users.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.Last
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
                         Return Users.FindAll.LastOrDefault()
                     End Using
                 ' Order of preference: the first expired record, then the first with TokenInfo
                 ' Nothing, then the first record.
                 Case SingleWith.For_Refresh_Token
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.DriveOnWeb)(CloudsEnum.DriveOnWeb.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         If CountUser.Equals(0) Then Return Nothing
@@ -272,15 +272,15 @@ Partial Public Class SingleClient
         Try
             Select Case WithA
                 Case SingleWith.SpecMark
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Peoples = LiteDB.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Peoples = db.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
                         Dim People As Model.PowerFolder
                         People = Peoples.FindOne(Query.EQ("_TheDefaultMark", TheDefaultMark))
                         Return People
                     End Using
                 Case SingleWith.First
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         ' A SessionKey that is Nothing counts as empty here, so such records are
@@ -288,21 +288,21 @@ Partial Public Class SingleClient
                         If CountUser.Equals(0) Then Return Nothing Else Return UserList.Where(Function(e) Not e.SessionKey = "").FirstOrDefault()
                     End Using
                 Case SingleWith.FirstAny
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
                         Return Users.FindAll.FirstOrDefault()
                     End Using
                 Case SingleWith.Last
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
                         Return Users.FindAll.LastOrDefault()
                     End Using
                 ' Order of preference: the first record with an empty SessionKey, then the first
                 ' with an empty Captcha, then the first record. Nothing counts as empty in both
                 ' tests.
                 Case SingleWith.For_Refresh_Token
-                    Using LiteDB = New LiteDatabase(dbPath)
-                        Dim Users = LiteDB.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
+                    Using db = New LiteDatabase(dbPath)
+                        Dim Users = db.GetCollection(Of Model.PowerFolder)(CloudsEnum.PowerFolder.ToString)
                         Dim UserList = Users.FindAll
                         Dim CountUser = UserList.Count
                         If CountUser.Equals(0) Then Return Nothing
